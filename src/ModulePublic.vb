@@ -578,6 +578,7 @@ Module ModulePublic
             Dim cY As Double = tbl2.Rows(0)("cY")
             Dim sA As Double = tbl1.Rows(0)("sA")
             Dim eA As Double = tbl1.Rows(0)("eA")
+            v = tbl1.Rows(0)("V")
             If v = True Then
                 ' When V is true, the arc is cut at x = msX on its lower half.
                 Ny = cY - Math.Sqrt(Rad * Rad - (msX - cX) * (msX - cX))
