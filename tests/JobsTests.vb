@@ -1,0 +1,175 @@
+Imports System.Drawing
+Imports System.Reflection
+
+''' <summary>
+''' The program's jobs, each through the form as a user drives it.
+''' </summary>
+Public Class JobsTests
+
+    <Fact>
+    Public Sub StartShowsTheSavedSettingsWithXOffsetZero()
+        Dim settings = Global.cncCAM.My.MySettings.Default
+        settings.BaseX = "7"
+        settings.OffsetX = "3"
+        settings.RadiusCutter = "2.5"
+        Dim seen As New List(Of String)
+        Run(Sub()
+                Global.cncCAM.My.MyProject.Forms.FormSet = Nothing
+                Using timer As New Timer With {.Interval = 100}
+                    AddHandler timer.Tick, Sub()
+                                               Dim f = Application.OpenForms.OfType(Of cncCAM.FormSet).FirstOrDefault()
+                                               If f Is Nothing OrElse Not f.Visible Then Return
+                                               timer.Stop()
+                                               seen.AddRange({f.tbBaseX.Text, f.tbOffsetX.Text, f.tbRezRadius.Text})
+                                               seen.Add(f Is Global.cncCAM.My.MyProject.Forms.FormSet)
+                                               f.Close()
+                                           End Sub
+                    timer.Start()
+                    Global.cncCAM.My.MyApplication.Main(New String() {})
+                End Using
+            End Sub)
+        Assert.Equal({"7", "0", "2.5", "True"}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub ChosenDrawingLandsInTheFileField()
+        Dim drawing = Path.Combine(Data, "profile.dxf")
+        Dim chosen As String = Nothing
+        Dim shown = Answering(Sub()
+                                  Dim f = MainForm()
+                                  f.tbFileDWG.Text = ""
+                                  f.btnOpenFile.PerformClick()
+                                  chosen = f.tbFileDWG.Text
+                              End Sub, drawing)
+        Assert.Equal({"[dialog]"}, shown)
+        Assert.Equal(drawing, chosen)
+    End Sub
+
+    <Theory>
+    <InlineData("profile.dxf")>
+    <InlineData("dome.dxf")>
+    Public Sub CreatesGCodeFromTheDrawing(drawing As String)
+        Dim nc = TempFile("part.nc")
+        Dim shown = Answering(Sub()
+                                  Dim f = MainForm()
+                                  Fill(f, Path.Combine(Data, drawing))
+                                  f.btnStartKod.PerformClick()
+                              End Sub, nc)
+        Assert.Equal({"[dialog]", "Готово"}, shown)
+        Dim lines = File.ReadAllLines(nc)
+        Assert.Equal("G0X1.000Y2.000Z3.000F500", lines.First())
+        Assert.Equal("G0X1.000Y2.000Z3.000", lines.Last())
+        Assert.True(lines.Length > 20)
+        Assert.All(lines, Sub(l) Assert.Matches("^G[01]X-?\d+\.\d{3}Y-?\d+\.\d{3}Z-?\d+\.\d{3}(F\d+)?$", l))
+    End Sub
+
+    <Theory>
+    <InlineData("", "4", "Не задан DXF файл!")>
+    <InlineData("profile.dxf", "", "Не задано количество проходов!")>
+    <InlineData("note.txt", "4", "Это не файл DXF!|В чертеже только одна линия!")>
+    <InlineData("one-line.dxf", "4", "В чертеже только одна линия!")>
+    <InlineData("vertical-start.dxf", "4", "Чертеж не должен начинаться с линии, перпендикулярной оси Х!")>
+    <InlineData("gap.dxf", "4", "Разрыв в чертеже!")>
+    Public Sub RefusesAnIncompleteJob(drawing As String, count As String, messages As String)
+        Dim shown = Answering(Sub()
+                                  Dim f = MainForm()
+                                  Fill(f, If(drawing = "", "", Path.Combine(Data, drawing)))
+                                  f.tbQntLayer.Text = count
+                                  f.btnStartKod.PerformClick()
+                              End Sub)
+        Assert.Equal(messages.Split("|"c), shown)
+    End Sub
+
+    <Fact>
+    Public Sub ReadsLinesArcsAndBulgedPolylines()
+        Run(Sub()
+                MainForm().tbFileDWG.Text = Path.Combine(Data, "entities.dxf")
+                ReadDXF()
+            End Sub)
+        Dim rows = Main.lstDXF.Rows.Cast(Of DataRow).Select(
+            Function(r) String.Join(" ", {r("Tip")}.Concat(
+                {"sX", "sY", "eX", "eY", "cX", "cY", "Rad", "V"}.Select(
+                    Function(c) If(IsDBNull(r(c)), "-", If(TypeOf r(c) Is Double, CStr(Math.Round(r(c), 3)), CStr(r(c))))))))
+        Assert.Equal({"AcDbArc 0 0 10 0 5 0 5 True",
+                      "AcDbLine 10 0 20 0 - - - -",
+                      "AcDbArc 20 0 30 0 25 0 5 True",
+                      "AcDbLine 30 0 40 0 - - - -"}, rows)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewDrawsBothProfiles()
+        Dim nc = TempFile("part.nc")
+        File.WriteAllLines(nc, {"G0X0.000Y0.000Z0.000F500", "G1X10.000Y-5.000Z-2.000F100", "G0X20.000Y0.000Z0.000"})
+        Dim colours As New HashSet(Of Integer)
+        Dim shown = Answering(Sub()
+                                  Dim f = MainForm()
+                                  f.tbRezBetween.Text = "10"
+                                  f.btnDrawKod.PerformClick()
+                                  Dim picture As Bitmap = f.picBox.Image
+                                  For x = 0 To picture.Width - 1 Step 2
+                                      For y = 0 To picture.Height - 1
+                                          colours.Add(picture.GetPixel(x, y).ToArgb())
+                                      Next
+                                  Next
+                              End Sub, nc)
+        Assert.Equal({"[dialog]"}, shown)
+        Assert.Contains(Color.Green.ToArgb(), colours)
+        Assert.Contains(Color.Red.ToArgb(), colours)
+    End Sub
+
+    <Fact>
+    Public Sub SavedSettingsComeBackInANewLoad()
+        Dim loaded As New List(Of String)
+        Run(Sub()
+                Dim f = MainForm()
+                Fill(f, "")
+                f.tbPrecision.Text = "0.25"
+                f.tbOffsetX.Text = "4"
+                f.btnSetSave.PerformClick()
+                f.Close()
+                Global.cncCAM.My.MySettings.Default.Reload()
+                f = MainForm()
+                loaded.AddRange({f.tbPrecision.Text, f.tbRezRadius.Text, f.tbSpeedFast.Text, f.tbBaseZ.Text, f.tbOffsetX.Text})
+            End Sub)
+        Assert.Equal({"0.25", "2", "500", "3", "0"}, loaded)
+    End Sub
+
+    <Fact>
+    Public Sub NumericFieldsTakeOnlyTheirKeys()
+        Run(Sub()
+                Dim f = MainForm()
+                For Each field In {f.tbBaseX, f.tbBaseY, f.tbBaseZ, f.tbLayerFirst, f.tbQntLayer}
+                    Assert.Equal("7"c, Press(field, "7"c))
+                    Assert.Equal(ChrW(8), Press(field, ChrW(8)))
+                    Assert.Equal(ChrW(0), Press(field, "."c))
+                    Assert.Equal(ChrW(0), Press(field, "a"c))
+                Next
+                For Each field In {f.tbRezRadius, f.tbLayerFinal, f.tbPrecision, f.tbRezBetween}
+                    field.Text = "1"
+                    Assert.Equal("."c, Press(field, ","c))
+                    Assert.Equal(ChrW(0), Press(field, "a"c))
+                    field.Text = "1.5"
+                    Assert.Equal(ChrW(0), Press(field, "."c))
+                Next
+            End Sub)
+    End Sub
+
+    Private Function Press(field As TextBox, key As Char) As Char
+        Dim e As New KeyPressEventArgs(key)
+        GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(field, {e})
+        Return e.KeyChar
+    End Function
+
+    <Fact>
+    Public Sub PictureFollowsTheFormAfterResize()
+        Dim size As Size
+        Run(Sub()
+                Dim f = MainForm()
+                f.Size = New Size(900, 900)
+                GetType(Form).GetMethod("OnResizeEnd", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                size = f.picBox.Size
+            End Sub)
+        Assert.Equal(New Size(860, 500), size)
+    End Sub
+
+End Class
