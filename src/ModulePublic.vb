@@ -681,7 +681,7 @@ Module ModulePublic
     ''' Num back. Example: 7 gives 3.5, which rounds to 4, and 4 × 2 = 8.
     ''' </summary>
     Function Even(ByVal Num As Integer) As Boolean
-        Return (Num = ((Num / 2) \ 1 * 2))
+        Return (Num = ((Num / 2) \ 1) * 2)
     End Function
     Public Function NewVersion() As Boolean
         Dim cl As New System.Net.WebClient()
