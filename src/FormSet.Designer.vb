@@ -78,6 +78,7 @@ Partial Class FormSet
         Me.btnFAQ = New System.Windows.Forms.Button()
         Me.picBox = New System.Windows.Forms.PictureBox()
         Me.btnSetSave = New System.Windows.Forms.Button()
+        Me.btnNewVer = New System.Windows.Forms.Button()
         Me.Label30 = New System.Windows.Forms.Label()
         Me.Label31 = New System.Windows.Forms.Label()
         Me.GroupBox4.SuspendLayout()
@@ -669,6 +670,16 @@ Partial Class FormSet
         Me.btnSetSave.Text = "Сохранить настройки"
         Me.btnSetSave.UseVisualStyleBackColor = True
         '
+        'btnNewVer
+        '
+        Me.btnNewVer.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(204, Byte))
+        Me.btnNewVer.Location = New System.Drawing.Point(597, 194)
+        Me.btnNewVer.Name = "btnNewVer"
+        Me.btnNewVer.Size = New System.Drawing.Size(160, 32)
+        Me.btnNewVer.TabIndex = 25
+        Me.btnNewVer.Text = "Новая версия?"
+        Me.btnNewVer.UseVisualStyleBackColor = True
+        '
         'Label30
         '
         Me.Label30.AutoSize = True
@@ -698,6 +709,7 @@ Partial Class FormSet
         Me.ClientSize = New System.Drawing.Size(784, 761)
         Me.Controls.Add(Me.Label31)
         Me.Controls.Add(Me.Label30)
+        Me.Controls.Add(Me.btnNewVer)
         Me.Controls.Add(Me.btnSetSave)
         Me.Controls.Add(Me.picBox)
         Me.Controls.Add(Me.btnFAQ)
@@ -781,6 +793,7 @@ Partial Class FormSet
     Friend WithEvents btnFAQ As Button
     Friend WithEvents picBox As PictureBox
     Friend WithEvents btnSetSave As Button
+    Friend WithEvents btnNewVer As Button
     Friend WithEvents tbSpeedFast As TextBox
     Friend WithEvents Label30 As Label
     Friend WithEvents Label31 As Label

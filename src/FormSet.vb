@@ -34,7 +34,7 @@ Public Class FormSet
 
     End Sub
 
-    Private Sub btnNewVer_Click(sender As Object, e As EventArgs)
+    Private Sub btnNewVer_Click(sender As Object, e As EventArgs) Handles btnNewVer.Click
         If NewVersion() Then
             MsgBox("Доступна новая версия!", MsgBoxStyle.Information)
         Else

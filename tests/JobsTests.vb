@@ -172,4 +172,63 @@ Public Class JobsTests
         Assert.Equal(New Size(860, 500), size)
     End Sub
 
+    <Theory>
+    <InlineData("1.1.0.0", "Доступна новая версия!")>
+    <InlineData("own", "Нет новой версии!")>
+    <InlineData(Nothing, "Нет новой версии!")>
+    Public Sub NewVersionButtonAsksTheUpdateServer(served As String, message As String)
+        Dim server As Process = Nothing
+        If served IsNot Nothing Then
+            Dim root = Path.GetDirectoryName(TempFile(""))
+            Directory.CreateDirectory(Path.Combine(root, "cncCAM"))
+            If served = "own" Then served = GetType(cncCAM.FormSet).Assembly.GetName().Version.ToString()
+            File.WriteAllText(Path.Combine(root, "cncCAM", "version.php"), served)
+            server = Process.Start(New ProcessStartInfo("python3", $"-m http.server 80 --bind 127.0.0.1 --directory ""{root}""") With {.UseShellExecute = False, .RedirectStandardError = True})
+            For tries = 1 To 100
+                Try
+                    Using New Net.Sockets.TcpClient("127.0.0.1", 80)
+                    End Using
+                    Exit For
+                Catch ex As Net.Sockets.SocketException
+                    Threading.Thread.Sleep(100)
+                End Try
+            Next
+        End If
+        Try
+            Assert.Equal({message}, Answering(Sub() MainForm().btnNewVer.PerformClick()))
+        Finally
+            If server IsNot Nothing Then
+                server.Kill()
+                server.WaitForExit()
+            End If
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HelpShowsItsPageInTheBrowserAndTheProgramGoesOn()
+        Dim folder = Path.GetDirectoryName(TempFile(""))
+        Dim browser = Path.Combine(folder, "http:", "cnc-help.example", "programmy", "cnccam")
+        Directory.CreateDirectory(Path.GetDirectoryName(browser))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "browser.sh"), browser)
+        Dim searched = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", folder & ":" & searched)
+        Dim running As Boolean
+        Try
+            Assert.Empty(Answering(Sub()
+                                       Dim f = MainForm()
+                                       f.btnFAQ.PerformClick()
+                                       running = f.Visible
+                                   End Sub))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searched)
+        End Try
+        Dim log = Path.Combine(folder, "browser.log")
+        For tries = 1 To 100
+            If File.Exists(log) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal({"http://cnc-help.example/programmy/cnccam"}, File.ReadAllLines(log))
+        Assert.True(running)
+    End Sub
+
 End Class
