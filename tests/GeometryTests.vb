@@ -3,21 +3,16 @@
 ''' </summary>
 Public Class GeometryTests
 
-    Private Shared Function Profile(ParamArray rows As Object()()) As DataTable
-        Dim t As New DataTable
-        For Each c In {"Tip", "sX", "sY", "eX", "eY", "cX", "cY", "Rad", "V"}
-            t.Columns.Add(c, If(c = "Tip", GetType(String), If(c = "V", GetType(Boolean), GetType(Double))))
-        Next
-        For Each r In rows
-            t.Rows.Add(r)
-        Next
-        Return t
-    End Function
+    Private Const Segments = "Tip sX sY eX eY cX cY Rad V"
 
-    Private Shared Function Points(columns As String, ParamArray rows As Object()()) As DataTable
+    ''' <summary>
+    ''' A table as the job's steps hand it on: Tip and the layer columns (Y1, Z1, ...) hold text, V
+    ''' a flag, the rest numbers.
+    ''' </summary>
+    Private Shared Function Table(columns As String, ParamArray rows As Object()()) As DataTable
         Dim t As New DataTable
         For Each c In columns.Split(" "c)
-            t.Columns.Add(c, If(c.Length = 1, GetType(Double), GetType(String)))
+            t.Columns.Add(c, If(c = "Tip" OrElse c Like "[YZ]#", GetType(String), If(c = "V", GetType(Boolean), GetType(Double))))
         Next
         For Each r In rows
             t.Rows.Add(r)
@@ -32,7 +27,7 @@ Public Class GeometryTests
 
     <Fact>
     Public Sub DelCollinearJoinsLinesThatGoOnInLine()
-        Dim t = Profile({"AcDbLine", 0, 0, 0, 5}, {"AcDbLine", 0, 5, 0, 9},
+        Dim t = Table(Segments, {"AcDbLine", 0, 0, 0, 5}, {"AcDbLine", 0, 5, 0, 9},
                         {"AcDbLine", 0, 9, 5, 9}, {"AcDbLine", 5, 9, 10, 9},
                         {"AcDbArc", 10, 9, 20, 9, 15, 9, 5, True}, {"AcDbLine", 20, 9, 30, 9})
         DelCollinear(t)
@@ -41,7 +36,7 @@ Public Class GeometryTests
 
     <Fact>
     Public Sub MoveTo0TakesXFromTheFirstStartAndYFromTheLowestPoint()
-        Dim t = Profile({"AcDbLine", 5, 3, 15, 3}, {"AcDbArc", 15, 3, 25, 3, 20, 3, 5, True}, {"AcDbLine", 25, 3, 35, 4})
+        Dim t = Table(Segments, {"AcDbLine", 5, 3, 15, 3}, {"AcDbArc", 15, 3, 25, 3, 20, 3, 5, True}, {"AcDbLine", 25, 3, 35, 4})
         MoveTo0(t)
         Assert.Equal({"AcDbLine 0 5 10 5", "AcDbArc 10 5 20 5", "AcDbLine 20 5 30 6"}, Ends(t))
         Assert.Equal({15.0, 5.0}, {t.Rows(1)("cX"), t.Rows(1)("cY")})
@@ -49,7 +44,7 @@ Public Class GeometryTests
 
     <Fact>
     Public Sub DrawOffsetMovesLinesByTheStepAndJoinsThemAtTheirCrossing()
-        Dim source = Profile({"AcDbLine", 0, 0, 10, 0}, {"AcDbLine", 10, 0, 20, 10})
+        Dim source = Table(Segments, {"AcDbLine", 0, 0, 10, 0}, {"AcDbLine", 10, 0, 20, 10})
         Dim offset As New DataTable
         DrawOffset(source, offset, 1)
         Assert.Equal({"AcDbLine 0 -1 10.414 -1", "AcDbLine 10.414 -1 20 8.586"}, Ends(offset))
@@ -61,8 +56,8 @@ Public Class GeometryTests
                       Dim f = MainForm()
                       Fill(f, "")
                       f.tbQntLayer.Text = "5"
-                      Main.lstPnt = Points("X Y Z", {0, 10, 10}, {1, -2, -2})
-                      Main.lstPntFn = Points("X Y Z", {0, 0, 0})
+                      Main.lstPnt = Table("X Y Z", {0, 10, 10}, {1, -2, -2})
+                      Main.lstPntFn = Table("X Y Z", {0, 0, 0})
                       BldReg1Rez2()
                   End Sub)
         Dim layers = Function(j As Integer) Enumerable.Range(1, 4).SelectMany(
@@ -79,8 +74,8 @@ Public Class GeometryTests
                       Fill(f, "")
                       f.tbQntLayer.Text = "2"
                       f.tbOffsetX.Text = "5"
-                      Main.lstPnt = Points("X Y Z Y1 Z1", {1, 0, 0, "-2", "-3"}, {10, 0, 0, "1", "1"})
-                      Main.lstPntFn = Points("X Y Z", {1, -2, -3}, {10, 1, 1})
+                      Main.lstPnt = Table("X Y Z Y1 Z1", {1, 0, 0, "-2", "-3"}, {10, 0, 0, "1", "1"})
+                      Main.lstPntFn = Table("X Y Z", {1, -2, -3}, {10, 1, 1})
                       SaveGkod2r1r()
                   End Sub, nc)
         Assert.Equal({"G0X6.000Y2.000Z3.000F100", "G1X15.000Y-1.000Z-1.000F50", "G0X6.000Y2.000Z3.000F500"}, File.ReadAllLines(nc))
