@@ -179,7 +179,7 @@ Public Class JobsTests
     Public Sub NewVersionButtonAsksTheUpdateServer(served As String, message As String)
         Dim server As Process = Nothing
         If served IsNot Nothing Then
-            Dim root = Path.GetDirectoryName(TempFile("x"))
+            Dim root = TempFolder()
             Directory.CreateDirectory(Path.Combine(root, "cncCAM"))
             If served = "own" Then served = GetType(cncCAM.FormSet).Assembly.GetName().Version.ToString()
             File.WriteAllText(Path.Combine(root, "cncCAM", "version.php"), served)
@@ -206,7 +206,7 @@ Public Class JobsTests
 
     <Fact>
     Public Sub HelpShowsItsPageInTheBrowserAndTheProgramGoesOn()
-        Dim folder = Path.GetDirectoryName(TempFile("x"))
+        Dim folder = TempFolder()
         Dim browser = Path.Combine(folder, "http:", "cnc-help.example", "programmy", "cnccam")
         Directory.CreateDirectory(Path.GetDirectoryName(browser))
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "browser.sh"), browser)

@@ -124,10 +124,12 @@ Module Ui
         f.tbSpeedFast.Text = "500"
     End Sub
 
+    Public Function TempFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    End Function
+
     Public Function TempFile(name As String) As String
-        Dim dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
-        Return Path.Combine(dir, name)
+        Return Path.Combine(TempFolder(), name)
     End Function
 
 End Module
