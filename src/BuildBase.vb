@@ -47,7 +47,7 @@ Module BuildBase
             lstB2.Rows.Add(dRow)
         Next
 
-        dtmp = -FormSet.tbSafetyDist.Text
+        dtmp = -Val(FormSet.tbSafetyDist.Text)
 
         ' 1
         dRow = lstB1.NewRow

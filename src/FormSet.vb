@@ -47,6 +47,9 @@ Public Class FormSet
             MsgBox("Не задан DXF файл!", MsgBoxStyle.Critical)
         ElseIf tbQntLayer.Text = "" Then
             MsgBox("Не задано количество проходов!", MsgBoxStyle.Critical)
+        ElseIf Val(tbPrecision.Text) = 0 Then
+            ' A zero step would never advance along an arc.
+            MsgBox("Не задана точность расчёта траектории!", MsgBoxStyle.Critical)
         Else
             Call Start()
         End If
@@ -54,7 +57,7 @@ Public Class FormSet
 
     Private Sub btnOpenFile_Click(sender As Object, e As EventArgs) Handles btnOpenFile.Click
         Dim openFileDialog1 As New OpenFileDialog()
-        openFileDialog1.InitialDirectory = "%USERPROFILE%\desktop\"
+        openFileDialog1.InitialDirectory = Environment.ExpandEnvironmentVariables("%USERPROFILE%\desktop\")
         openFileDialog1.Filter = "Файлы CAD (*.dxf) |*.dxf"
         openFileDialog1.RestoreDirectory = True
 
@@ -106,7 +109,7 @@ Public Class FormSet
 
         Dim objStreamReader As StreamReader
         Dim openFileDialog1 As New OpenFileDialog()
-        openFileDialog1.InitialDirectory = "%USERPROFILE%\desktop\"
+        openFileDialog1.InitialDirectory = Environment.ExpandEnvironmentVariables("%USERPROFILE%\desktop\")
         openFileDialog1.Filter = "Файлы CNC (*.nc; *.tap |*.nc; *.tap"
         openFileDialog1.RestoreDirectory = True
 
@@ -125,6 +128,8 @@ Public Class FormSet
             y1 = InStr(1, str, "Y", CompareMethod.Text)
             z1 = InStr(1, str, "Z", CompareMethod.Text)
             f1 = InStr(1, str, "F", CompareMethod.Text)
+            ' A line without all three coordinates, such as a header or a tool command, is skipped.
+            If x1 = 0 Or y1 = 0 Or z1 = 0 Then Continue Do
 
             ' Each line is read as X, Y, Z in that order, with an optional F after Z. Val stops at
             ' the first non-numeric character, gives 0 for empty text and takes only '.' as the
@@ -166,7 +171,7 @@ Public Class FormSet
         objStreamReader.BaseStream.Seek(0, SeekOrigin.Begin)
 
         ' From here MaxObX and MaxObY hold pixel offsets, not spans.
-        MaxObX = 25 - Xmin
+        MaxObX = 25 - Xmin * Uvel_
         ' Centres the range on half the height: with height 400, Ymin -10, Ymax 30 and scale 3.5
         ' the offset is 165, so Ymin maps to 130 and Ymax to 270.
         MaxObY = picBox.Height / 2 + ((Ymax - Ymin) * Uvel_ / 2 - Ymax * Uvel_)
@@ -178,6 +183,7 @@ Public Class FormSet
             y1 = InStr(1, str, "Y", CompareMethod.Text)
             z1 = InStr(1, str, "Z", CompareMethod.Text)
             f1 = InStr(1, str, "F", CompareMethod.Text)
+            If x1 = 0 Or y1 = 0 Or z1 = 0 Then Continue Do
 
             xkp = Val(Mid$(str, x1 + 1, y1 - x1 - 1))
             xkp2 = Val(Mid$(str, x1 + 1, y1 - x1 - 1)) - Val(tbRezBetween.Text)
@@ -214,6 +220,9 @@ Public Class FormSet
         ' DrawLines needs at least two points in each list.
         Canv_.DrawLines(myPen_, L1.ToArray)
         Canv_.DrawLines(mypalka_, L2.ToArray)
+        Canv_.Dispose()
+        myPen_.Dispose()
+        mypalka_.Dispose()
 
     End Sub
 

@@ -20,11 +20,13 @@ Module ModulePublic
             'Совпадают по Х
             If Tbl.Rows(i)("Tip") = "AcDbLine" And Tbl.Rows(i + 1)("Tip") = "AcDbLine" And Math.Round(Tbl.Rows(i)("sX"), 3) = Math.Round(Tbl.Rows(i)("eX"), 3) And Math.Round(Tbl.Rows(i)("eX"), 3) = Math.Round(Tbl.Rows(i + 1)("sX"), 3) And Math.Round(Tbl.Rows(i + 1)("sX"), 3) = Math.Round(Tbl.Rows(i + 1)("eX"), 3) Then
                 ' Two vertical lines in a row on the same X become one. The first takes the
-                ' second's end Y, and the second is removed.
+                ' second's end Y, and the second is removed; the merged line is then compared
+                ' with the next one.
                 Tbl.Rows(i)("eY") = Tbl.Rows(i + 1)("eY")
                 Tbl.Rows(i + 1).Delete()
+            Else
+                i += 1
             End If
-            i += 1
         Loop
 
         'Удаление Line-Line
@@ -37,8 +39,9 @@ Module ModulePublic
                 ' second's end X.
                 Tbl.Rows(i)("eX") = Tbl.Rows(i + 1)("eX")
                 Tbl.Rows(i + 1).Delete()
+            Else
+                i += 1
             End If
-            i += 1
         Loop
     End Sub
     ''' <summary>
@@ -224,9 +227,10 @@ Module ModulePublic
         Dim Dy2 As Double
         Dim Nx As Double
         Dim Ny As Double
-        ' The upper bound is fixed when the loop starts, so rows inserted inside the loop do not
-        ' raise the limit.
-        For i = 0 To tbl2.Rows.Count - 2
+        ' The bound is read on every pass, so the pairs behind a row inserted inside the loop
+        ' are joined too.
+        i = 0
+        Do While i <= tbl2.Rows.Count - 2
             'Если элемент линейный и следующий тоже линейный
             If tbl2.Rows(i)("Tip") = "AcDbLine" And tbl2.Rows(i + 1)("Tip") = "AcDbLine" Then
                 Ux1 = tbl2.Rows(i)("sX")
@@ -239,7 +243,8 @@ Module ModulePublic
                 Dy2 = tbl2.Rows(i + 1)("eY")
                 ' Two steep offset lines where the first falls and the second rises meet in a
                 ' valley. Instead of intersecting them, a corner arc of radius Stp is inserted
-                ' around the source corner, which is the end of tbl1 row i. The arc goes in at i +
+                ' around the source corner, which is the end of the tbl1 row that tbl2 row i came
+                ' from: tbl2 is ahead of tbl1 by the arcs inserted so far. The arc goes in at i +
                 ' 1, so the next pass pairs that arc with the following line.
                 If (Math.Abs(Uy2 - Uy1) > Math.Abs(Ux2 - Ux1)) And (Math.Abs(Dy2 - Dy1) > Math.Abs(Dx2 - Dx1)) And (Uy1 > Uy2) And (Dy1 < Dy2) Then
                     dr = tbl2.NewRow
@@ -248,8 +253,8 @@ Module ModulePublic
                     dr("sY") = Uy2
                     dr("eX") = Dx1
                     dr("eY") = Dy1
-                    dr("cX") = tbl1.Rows(i)("eX")
-                    dr("cY") = tbl1.Rows(i)("eY")
+                    dr("cX") = tbl1.Rows(i - tbl2.Rows.Count + tbl1.Rows.Count)("eX")
+                    dr("cY") = tbl1.Rows(i - tbl2.Rows.Count + tbl1.Rows.Count)("eY")
                     dr("Rad") = Stp
                     dr("V") = True
                     tbl2.Rows.InsertAt(dr, i + 1)
@@ -299,7 +304,8 @@ Module ModulePublic
                 ' value below zero means that X lies outside the circle, so that bound is moved.
                 ' When line-minus-arc has the same sign at A and at the midpoint, the crossing
                 ' lies in the right half. The loop stops once the interval is under 1e-6 or a
-                ' bound lies exactly on the circle's edge.
+                ' bound lies exactly on the circle's edge; the joint is then that bound, with the
+                ' line's Y there (YY2 at A, loc1 at B).
                 Do
                     XX = (A + B) / 2
                     YY2 = ((Uy2 - Uy1) * A + (Ux2 * Uy1 - Ux1 * Uy2)) / (Ux2 - Ux1)
@@ -340,9 +346,11 @@ Module ModulePublic
                     Else
                         If D1 = 0 Then
                             XX = A
+                            YY1 = YY2
                             Exit Do
                         ElseIf D3 = 0 Then
                             XX = B
+                            YY1 = loc1
                             Exit Do
                         ElseIf D2 = 0 Then
                             Exit Do
@@ -434,9 +442,11 @@ Module ModulePublic
                         Else
                             If D1 = 0 Then
                                 XX = A
+                                YY1 = YY2
                                 Exit Do
                             ElseIf D3 = 0 Then
                                 XX = B
+                                YY1 = loc1
                                 Exit Do
                             ElseIf D2 = 0 Then
                                 Exit Do
@@ -526,13 +536,17 @@ Module ModulePublic
                     End If
                 Loop While Math.Abs(A - B) > 0.000001
 
-                ' Only X is solved, and the joint keeps Y0 as its height.
+                ' The joint takes the first circle's Y at XX, on the branch nearer Y0.
+                YY2 = ucY + Math.Sqrt(uRa * uRa - (XX - ucX) * (XX - ucX))
+                YY1 = ucY - Math.Sqrt(uRa * uRa - (XX - ucX) * (XX - ucX))
+                If Math.Abs(Y0 - YY2) < Math.Abs(Y0 - YY1) Then Y0 = YY2 Else Y0 = YY1
                 tbl2.Rows(i)("eX") = XX
                 tbl2.Rows(i)("eY") = Y0
                 tbl2.Rows(i + 1)("sX") = XX
                 tbl2.Rows(i + 1)("sY") = Y0
             End If
-        Next
+            i += 1
+        Loop
 
         '--------------Удаляем излишки
         'Прибавляем  начальный элемент
@@ -697,6 +711,8 @@ Module ModulePublic
         Catch
             ' Any download failure counts as no new version.
             Return False
+        Finally
+            cl.Dispose()
         End Try
 
         ' OldVersionS holds the server reply and NewVersionS holds the running version. Both need

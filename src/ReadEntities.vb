@@ -156,6 +156,9 @@ Module ReadEntities
                 ElseIf Str = "ENDSEC" Then
                     ' ENDSEC closes the entity section and is the only exit from the reading loop.
                     Exit Do
+                Else
+                    ' Any other entity is read through to the next "  0" and left out.
+                    strDXF = reader.ReadLine
                 End If
             End While
             If Str = "LINE" Then
@@ -241,8 +244,10 @@ Module ReadEntities
                         ' for A, and the stored radius takes the absolute value.
                         Radius = Chord / (2 * Math.Sin(phi / 2))
                         ' A is the distance from the chord midpoint to the centre along the
-                        ' chord's normal.
+                        ' chord's normal. An arc larger than a half circle (bulge beyond 1) has its
+                        ' centre on the other side of the chord.
                         A = Math.Sqrt(Radius * Radius - Chord / 2 * (Chord / 2))
+                        If Math.Abs(tblLine.Rows(i)("V")) > 1 Then A = -A
                         If tblLine.Rows(i)("V") > 0 Then
                             If X1 < X2 Then
                                 ' The centre is the chord midpoint shifted by A along the left
@@ -278,19 +283,20 @@ Module ReadEntities
                         dY = Y1 - D
                         ' Atan2(|dX|, |dY|) measures from the Y axis. The branches below turn it
                         ' into the angle from +X in the range 0..2*pi. For dX = dY = 1 the angle
-                        ' is pi/4; for dX = -1, dY = 1 it is 3*pi/4.
+                        ' is pi/4; for dX = -1, dY = 1 it is 3*pi/4. A point on an axis through
+                        ' the centre falls into one of them too: dX = -1, dY = 0 gives pi.
                         angleS = Math.Atan2(Math.Abs(dX), Math.Abs(dY))
                         If dX > 0 And dY < 0 Then angleS = 3.14159265359 + 3.14159265359 / 2 + angleS
-                        If dX < 0 And dY < 0 Then angleS = 3.14159265359 + 3.14159265359 / 2 - angleS
-                        If dX < 0 And dY > 0 Then angleS = 3.14159265359 / 2 + angleS
-                        If dX > 0 And dY > 0 Then angleS = 3.14159265359 / 2 - angleS
+                        If dX <= 0 And dY < 0 Then angleS = 3.14159265359 + 3.14159265359 / 2 - angleS
+                        If dX < 0 And dY >= 0 Then angleS = 3.14159265359 / 2 + angleS
+                        If dX >= 0 And dY >= 0 Then angleS = 3.14159265359 / 2 - angleS
                         dX = X2 - c
                         dY = Y2 - D
                         angleE = Math.Atan2(Math.Abs(dX), Math.Abs(dY))
                         If dX > 0 And dY < 0 Then angleE = 3.14159265359 + 3.14159265359 / 2 + angleE
-                        If dX < 0 And dY < 0 Then angleE = 3.14159265359 + 3.14159265359 / 2 - angleE
-                        If dX < 0 And dY > 0 Then angleE = 3.14159265359 / 2 + angleE
-                        If dX > 0 And dY > 0 Then angleE = 3.14159265359 / 2 - angleE
+                        If dX <= 0 And dY < 0 Then angleE = 3.14159265359 + 3.14159265359 / 2 - angleE
+                        If dX < 0 And dY >= 0 Then angleE = 3.14159265359 / 2 + angleE
+                        If dX >= 0 And dY >= 0 Then angleE = 3.14159265359 / 2 - angleE
 
                         If angleS < angleE Then
                             row("sA") = angleS
@@ -323,7 +329,7 @@ Module ReadEntities
             ' when their end equals the previous row's end, so the contour stays continuous.
             If Main.lstDXF.Rows(i)("Tip") = "AcDbLine" And Math.Round(Main.lstDXF.Rows(i)("sX"), 3) = Math.Round(Main.lstDXF.Rows(i)("eX"), 3) Then
                 If i = 0 Then
-                    If Math.Round(Main.lstDXF.Rows(i)("sY"), 3) = Math.Round(Main.lstDXF.Rows(i + 1)("sY"), 3) Or Math.Round(Main.lstDXF.Rows(i)("sY"), 3) = Math.Round(Main.lstDXF.Rows(i + 1)("eY"), 3) Then
+                    If Main.lstDXF.Rows.Count > 1 AndAlso (Math.Round(Main.lstDXF.Rows(i)("sY"), 3) = Math.Round(Main.lstDXF.Rows(i + 1)("sY"), 3) Or Math.Round(Main.lstDXF.Rows(i)("sY"), 3) = Math.Round(Main.lstDXF.Rows(i + 1)("eY"), 3)) Then
                         X1 = Main.lstDXF.Rows(i)("eY")
                         Main.lstDXF.Rows(i)("eY") = Main.lstDXF.Rows(i)("sY")
                         Main.lstDXF.Rows(i)("sY") = X1

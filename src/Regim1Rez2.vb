@@ -35,23 +35,26 @@ Module Regim1Rez2
         gz1 = "Z1"
 
 
-        For j = 0 To Main.lstPnt.Rows.Count - 1
-            y1 = Main.lstPnt.Rows(j)("Y")
-            ' Only positive values are scaled. Zero and negative points keep their measured value
-            ' in every layer.
-            If y1 > 0 Then
-                y1 = y1 * t1 * m
-            End If
-            Main.lstPnt.Rows(j)(gy1) = y1
+        ' One layer is the finishing pass alone, with no Y1 and Z1 columns to fill.
+        If qntL > 1 Then
+            For j = 0 To Main.lstPnt.Rows.Count - 1
+                y1 = Main.lstPnt.Rows(j)("Y")
+                ' Only positive values are scaled. Zero and negative points keep their measured value
+                ' in every layer.
+                If y1 > 0 Then
+                    y1 = y1 * t1 * m
+                End If
+                Main.lstPnt.Rows(j)(gy1) = y1
 
-            z1 = Main.lstPnt.Rows(j)("Z")
-            If z1 > 0 Then
-                z1 = z1 * t1
-            End If
-            Main.lstPnt.Rows(j)(gz1) = z1
+                z1 = Main.lstPnt.Rows(j)("Z")
+                If z1 > 0 Then
+                    z1 = z1 * t1
+                End If
+                Main.lstPnt.Rows(j)(gz1) = z1
 
 
-        Next
+            Next
+        End If
 
         If qntL > 2 Then
 
@@ -219,15 +222,15 @@ Module Regim1Rez2
         ' This retracts to base Y and Z at the fast feed while keeping the last X, before
         ' returning to base X.
         r("X") = dt.Rows(dt.Rows.Count - 1)("X")
-        r("Y") = FormSet.tbBaseY.Text
-        r("Z") = FormSet.tbBaseZ.Text
-        r("F") = FormSet.tbSpeedFast.Text
+        r("Y") = Val(FormSet.tbBaseY.Text)
+        r("Z") = Val(FormSet.tbBaseZ.Text)
+        r("F") = Val(FormSet.tbSpeedFast.Text)
         dt.Rows.Add(r)
         ' последняя строка
         r = dt.NewRow
-        r("X") = FormSet.tbBaseX.Text
-        r("Y") = FormSet.tbBaseY.Text
-        r("Z") = FormSet.tbBaseZ.Text
+        r("X") = Val(FormSet.tbBaseX.Text)
+        r("Y") = Val(FormSet.tbBaseY.Text)
+        r("Z") = Val(FormSet.tbBaseZ.Text)
 
         dt.Rows.Add(r)
         'проверка
@@ -288,7 +291,7 @@ Module Regim1Rez2
             Next
         End If
 
-        sfd.InitialDirectory = "%USERPROFILE%\desktop\"
+        sfd.InitialDirectory = Environment.ExpandEnvironmentVariables("%USERPROFILE%\desktop\")
         sfd.Filter = "Файлы NC (*.nc) |*.nc"
         sfd.RestoreDirectory = True
         sfd.AddExtension = True

@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class GeometryTests
 
-    Private Const Segments = "Tip sX sY eX eY cX cY Rad V"
+    Private Const Segments = "Tip sX sY eX eY cX cY Rad V sA eA"
 
     ''' <summary>
     ''' A table as the job's steps hand it on: Tip and the layer columns (Y1, Z1, ...) hold text, V
@@ -27,8 +27,8 @@ Public Class GeometryTests
 
     <Fact>
     Public Sub DelCollinearJoinsLinesThatGoOnInLine()
-        Dim t = Table(Segments, {"AcDbLine", 0, 0, 0, 5}, {"AcDbLine", 0, 5, 0, 9},
-                        {"AcDbLine", 0, 9, 5, 9}, {"AcDbLine", 5, 9, 10, 9},
+        Dim t = Table(Segments, {"AcDbLine", 0, 0, 0, 5}, {"AcDbLine", 0, 5, 0, 7}, {"AcDbLine", 0, 7, 0, 9},
+                        {"AcDbLine", 0, 9, 5, 9}, {"AcDbLine", 5, 9, 8, 9}, {"AcDbLine", 8, 9, 10, 9},
                         {"AcDbArc", 10, 9, 20, 9, 15, 9, 5, True}, {"AcDbLine", 20, 9, 30, 9})
         DelCollinear(t)
         Assert.Equal({"AcDbLine 0 0 0 9", "AcDbLine 0 9 10 9", "AcDbArc 10 9 20 9", "AcDbLine 20 9 30 9"}, Ends(t))
@@ -48,6 +48,25 @@ Public Class GeometryTests
         Dim offset As New DataTable
         DrawOffset(source, offset, 1)
         Assert.Equal({"AcDbLine 0 -1 10.414 -1", "AcDbLine 10.414 -1 20 8.586"}, Ends(offset))
+    End Sub
+
+    <Fact>
+    Public Sub DrawOffsetRoundsEachValleyAroundItsOwnCornerAndJoinsEveryPair()
+        Dim source = Table(Segments, {"AcDbLine", 0, 10, 1, 0}, {"AcDbLine", 1, 0, 2, 10}, {"AcDbLine", 2, 10, 3, 0}, {"AcDbLine", 3, 0, 4, 10})
+        Dim offset As New DataTable
+        DrawOffset(source, offset, 1)
+        Assert.Equal({"AcDbLine 0 -0.05 0.005 -0.1", "AcDbArc 0.005 -0.1 1.995 -0.1", "AcDbLine 1.995 -0.1 2 -0.05",
+                      "AcDbLine 2 -0.05 2.005 -0.1", "AcDbArc 2.005 -0.1 3.995 -0.1", "AcDbLine 3.995 -0.1 4 -0.05"}, Ends(offset))
+        Assert.Equal({1.0, 0.0, 3.0, 0.0}, {offset.Rows(1)("cX"), offset.Rows(1)("cY"), offset.Rows(4)("cX"), offset.Rows(4)("cY")})
+    End Sub
+
+    <Fact>
+    Public Sub DrawOffsetSolvesBothCoordinatesOfEachJoint()
+        Dim offset As New DataTable
+        DrawOffset(Table(Segments, {"AcDbLine", 0, 0, 20, 5}, {"AcDbArc", 20, 5, 40, 5, 30, 5, 10, True, Math.PI, 2 * Math.PI}, {"AcDbLine", 40, 5, 60, 0}), offset, 1)
+        Assert.Equal({"AcDbLine 0 -1.031 19 3.719", "AcDbArc 19 3.719 41 3.719", "AcDbLine 41 3.719 60 -1.031"}, Ends(offset))
+        DrawOffset(Table(Segments, {"AcDbArc", 0, 0, 20, 0, 10, 0, 10, True, Math.PI, 2 * Math.PI}, {"AcDbArc", 20, 0, 40, 0, 30, 0, 10, True, Math.PI, 2 * Math.PI}), offset, 1)
+        Assert.Equal({"AcDbArc 0 -4.583 20 -4.583", "AcDbArc 20 -4.583 40 -4.583"}, Ends(offset))
     End Sub
 
     <Fact>

@@ -64,17 +64,35 @@ Public Class JobsTests
     End Sub
 
     <Theory>
+    <InlineData("tbQntLayer", "1")>
+    <InlineData("tbSafetyDist", "")>
+    <InlineData("tbBaseY", "")>
+    Public Sub CreatesGCodeWithAFieldAtItsEdge(field As String, value As String)
+        Dim nc = TempFile("part.nc")
+        Dim shown = Answering(Sub()
+                                  Dim f = MainForm()
+                                  Fill(f, Path.Combine(Data, "profile.dxf"))
+                                  f.Controls.Find(field, True)(0).Text = value
+                                  f.btnStartKod.PerformClick()
+                              End Sub, nc)
+        Assert.Equal({"[dialog]", "Готово"}, shown)
+        Assert.All(File.ReadAllLines(nc), Sub(l) Assert.Matches("^G[01]X-?\d+\.\d{3}Y-?\d+\.\d{3}Z-?\d+\.\d{3}(F\d+)?$", l))
+    End Sub
+
+    <Theory>
     <InlineData("", "4", "Не задан DXF файл!")>
     <InlineData("profile.dxf", "", "Не задано количество проходов!")>
     <InlineData("note.txt", "4", "Это не файл DXF!|В чертеже только одна линия!")>
     <InlineData("one-line.dxf", "4", "В чертеже только одна линия!")>
     <InlineData("vertical-start.dxf", "4", "Чертеж не должен начинаться с линии, перпендикулярной оси Х!")>
     <InlineData("gap.dxf", "4", "Разрыв в чертеже!")>
-    Public Sub RefusesAnIncompleteJob(drawing As String, count As String, messages As String)
+    <InlineData("profile.dxf", "4", "Не задана точность расчёта траектории!", "")>
+    Public Sub RefusesAnIncompleteJob(drawing As String, count As String, messages As String, Optional precision As String = "0.5")
         Dim shown = Answering(Sub()
                                   Dim f = MainForm()
                                   Fill(f, If(drawing = "", "", Path.Combine(Data, drawing)))
                                   f.tbQntLayer.Text = count
+                                  f.tbPrecision.Text = precision
                                   f.btnStartKod.PerformClick()
                               End Sub)
         Assert.Equal(messages.Split("|"c), shown)
@@ -88,33 +106,36 @@ Public Class JobsTests
             End Sub)
         Dim rows = Main.lstDXF.Rows.Cast(Of DataRow).Select(
             Function(r) String.Join(" ", {r("Tip")}.Concat(
-                {"sX", "sY", "eX", "eY", "cX", "cY", "Rad", "V"}.Select(
+                {"sX", "sY", "eX", "eY", "cX", "cY", "Rad", "V", "sA", "eA"}.Select(
                     Function(c) If(IsDBNull(r(c)), "-", If(TypeOf r(c) Is Double, CStr(Math.Round(r(c), 3)), CStr(r(c))))))))
-        Assert.Equal({"AcDbArc 0 0 10 0 5 0 5 True",
-                      "AcDbLine 10 0 20 0 - - - -",
-                      "AcDbArc 20 0 30 0 25 0 5 True",
-                      "AcDbLine 30 0 40 0 - - - -"}, rows)
+        Assert.Equal({"AcDbArc 0 0 10 0 5 0 5 True 0 3.142",
+                      "AcDbLine 10 0 20 0 - - - - - -",
+                      "AcDbArc 20 0 30 0 25 0 5 True 3.142 6.283",
+                      "AcDbLine 30 0 40 0 - - - - - -",
+                      "AcDbArc 40 0 50 0 45 -3.75 6.25 True 0.644 2.498"}, rows)
     End Sub
 
-    <Fact>
-    Public Sub PreviewDrawsBothProfiles()
+    <Theory>
+    <InlineData("%|G0X0.000Y0.000Z0.000F500|G1X10.000Y-5.000Z-2.000F100|G0X20.000Y0.000Z0.000|M30")>
+    <InlineData("G0X-40.000Y0.000Z0.000F500|G1X-30.000Y-5.000Z-2.000F100|G0X-20.000Y0.000Z0.000")>
+    Public Sub PreviewDrawsBothProfiles(program As String)
         Dim nc = TempFile("part.nc")
-        File.WriteAllLines(nc, {"G0X0.000Y0.000Z0.000F500", "G1X10.000Y-5.000Z-2.000F100", "G0X20.000Y0.000Z0.000"})
-        Dim colours As New HashSet(Of Integer)
+        File.WriteAllLines(nc, program.Split("|"c))
+        Dim leftmost As New Dictionary(Of Integer, Integer)
         Dim shown = Answering(Sub()
                                   Dim f = MainForm()
                                   f.tbRezBetween.Text = "10"
                                   f.btnDrawKod.PerformClick()
                                   Dim picture As Bitmap = f.picBox.Image
-                                  For x = 0 To picture.Width - 1 Step 2
+                                  For x = picture.Width - 1 To 0 Step -1
                                       For y = 0 To picture.Height - 1
-                                          colours.Add(picture.GetPixel(x, y).ToArgb())
+                                          leftmost(picture.GetPixel(x, y).ToArgb()) = x
                                       Next
                                   Next
                               End Sub, nc)
         Assert.Equal({"[dialog]"}, shown)
-        Assert.Contains(Color.Green.ToArgb(), colours)
-        Assert.Contains(Color.Red.ToArgb(), colours)
+        Assert.Equal(50, leftmost(Color.Green.ToArgb()))
+        Assert.Contains(Color.Red.ToArgb(), leftmost.Keys)
     End Sub
 
     <Fact>
