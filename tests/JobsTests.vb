@@ -48,35 +48,24 @@ Public Class JobsTests
     <Theory>
     <InlineData("profile.dxf")>
     <InlineData("dome.dxf")>
-    Public Sub CreatesGCodeFromTheDrawing(drawing As String)
+    <InlineData("profile.dxf", "tbQntLayer", "1")>
+    <InlineData("profile.dxf", "tbSafetyDist", "")>
+    <InlineData("profile.dxf", "tbBaseY", "", "G0X1.000Y0.000Z3.000F500", "G0X1.000Y0.000Z3.000")>
+    Public Sub CreatesGCodeFromTheDrawing(drawing As String, Optional field As String = Nothing, Optional value As String = Nothing,
+                                          Optional first As String = "G0X1.000Y2.000Z3.000F500", Optional last As String = "G0X1.000Y2.000Z3.000")
         Dim nc = TempFile("part.nc")
         Dim shown = Answering(Sub()
                                   Dim f = MainForm()
                                   Fill(f, Path.Combine(Data, drawing))
+                                  If field IsNot Nothing Then f.Controls.Find(field, True)(0).Text = value
                                   f.btnStartKod.PerformClick()
                               End Sub, nc)
         Assert.Equal({"[dialog]", "Готово"}, shown)
         Dim lines = File.ReadAllLines(nc)
-        Assert.Equal("G0X1.000Y2.000Z3.000F500", lines.First())
-        Assert.Equal("G0X1.000Y2.000Z3.000", lines.Last())
+        Assert.Equal(first, lines.First())
+        Assert.Equal(last, lines.Last())
         Assert.True(lines.Length > 20)
         Assert.All(lines, Sub(l) Assert.Matches("^G[01]X-?\d+\.\d{3}Y-?\d+\.\d{3}Z-?\d+\.\d{3}(F\d+)?$", l))
-    End Sub
-
-    <Theory>
-    <InlineData("tbQntLayer", "1")>
-    <InlineData("tbSafetyDist", "")>
-    <InlineData("tbBaseY", "")>
-    Public Sub CreatesGCodeWithAFieldAtItsEdge(field As String, value As String)
-        Dim nc = TempFile("part.nc")
-        Dim shown = Answering(Sub()
-                                  Dim f = MainForm()
-                                  Fill(f, Path.Combine(Data, "profile.dxf"))
-                                  f.Controls.Find(field, True)(0).Text = value
-                                  f.btnStartKod.PerformClick()
-                              End Sub, nc)
-        Assert.Equal({"[dialog]", "Готово"}, shown)
-        Assert.All(File.ReadAllLines(nc), Sub(l) Assert.Matches("^G[01]X-?\d+\.\d{3}Y-?\d+\.\d{3}Z-?\d+\.\d{3}(F\d+)?$", l))
     End Sub
 
     <Theory>
