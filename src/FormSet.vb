@@ -63,8 +63,6 @@ Public Class FormSet
 
         If openFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             tbFileDWG.Text = openFileDialog1.FileName
-        Else
-
         End If
 
     End Sub
@@ -83,8 +81,6 @@ Public Class FormSet
         Dim Ymin As Double = 0
         Dim MaxObX As Double = 0
         Dim MaxObY As Double = 0
-        Dim g1 As Point
-        Dim g2 As Point
         Dim L1 As New List(Of Point)
         Dim L2 As New List(Of Point)
 
@@ -101,7 +97,6 @@ Public Class FormSet
         objectBitMap_ = New Bitmap(picBox.Width, picBox.Height)
         Dim col_ As Color = Color.Black
         myPen_ = New Pen(col_, 1)
-        Dim col2_ As Color = Color.Red
         mypalka_ = New Pen(col_, 1)
         Canv_ = Graphics.FromImage(objectBitMap_)
 
@@ -135,7 +130,7 @@ Public Class FormSet
             ' the first non-numeric character, gives 0 for empty text and takes only '.' as the
             ' decimal point.
             xkp = Val(Mid$(str, x1 + 1, y1 - x1 - 1))
-            xkp2 = Val(Mid$(str, x1 + 1, y1 - x1 - 1)) - Val(tbRezBetween.Text)
+            xkp2 = xkp - Val(tbRezBetween.Text)
             ykp = Val(Mid$(str, y1 + 1, z1 - y1 - 1))
 
             If f1 <> 0 Then
@@ -186,7 +181,7 @@ Public Class FormSet
             If x1 = 0 Or y1 = 0 Or z1 = 0 Then Continue Do
 
             xkp = Val(Mid$(str, x1 + 1, y1 - x1 - 1))
-            xkp2 = Val(Mid$(str, x1 + 1, y1 - x1 - 1)) - Val(tbRezBetween.Text)
+            xkp2 = xkp - Val(tbRezBetween.Text)
             ykp = Val(Mid$(str, y1 + 1, z1 - y1 - 1))
 
             If f1 <> 0 Then
@@ -196,12 +191,8 @@ Public Class FormSet
             End If
 
             ' Point takes integers, so fractional pixel values are rounded.
-            g1 = New Point(xkp * (Uvel_) + Xcng_ + MaxObX, ykp * (Uvel_) + MaxObY)
-            g2 = New Point(xkp2 * (Uvel_) + Xcng_ + MaxObX, zkp * (Uvel_) + MaxObY)
-
-            L1.Add(g1)
-
-            L2.Add(g2)
+            L1.Add(New Point(xkp * Uvel_ + Xcng_ + MaxObX, ykp * Uvel_ + MaxObY))
+            L2.Add(New Point(xkp2 * Uvel_ + Xcng_ + MaxObX, zkp * Uvel_ + MaxObY))
 
         Loop
 
@@ -245,7 +236,7 @@ Public Class FormSet
         e.KeyChar = ChrW(0)
     End Sub
 
-    Private Sub tbRadiusRez_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbRezRadius.KeyPress
+    Private Sub tbRezRadius_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbRezRadius.KeyPress
         Dim Key = Asc(e.KeyChar)
         If (Key >= 48 And Key <= 57) Or (Key = 8 Or Key = 127) Then Return
         ' Comma and period both become '.', and only one is accepted, so the text stays readable
