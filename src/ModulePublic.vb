@@ -58,7 +58,7 @@ Module ModulePublic
         For row = 0 To Tbl.Rows.Count - 1
             Tbl.Rows(row)("sX") = Math.Round(Tbl.Rows(row)("sX") - minX, 3)
             Tbl.Rows(row)("eX") = Math.Round(Tbl.Rows(row)("eX") - minX, 3)
-            If Tbl.Rows(row)("Tip") = "AcDbArc" = True Then
+            If Tbl.Rows(row)("Tip") = "AcDbArc" Then
                 Tbl.Rows(row)("cX") = Tbl.Rows(row)("cX") - minX
             End If
         Next
@@ -73,12 +73,9 @@ Module ModulePublic
             minY = Math.Min(minY, Tbl.Rows(row)("eY"))
         Next
         For row = 0 To Tbl.Rows.Count - 1
-            If Tbl.Rows(row)("Tip") = "AcDbArc" = True Then
-                If CBool(Tbl.Rows(row)("V")) = True Then
-                    Dim r As Double = Tbl.Rows(row)("Rad")
-                    Dim Cy As Double = Tbl.Rows(row)("cY")
-                    Dim Y As Double = Cy - r
-                    minY = Math.Min(minY, Y)
+            If Tbl.Rows(row)("Tip") = "AcDbArc" Then
+                If Tbl.Rows(row)("V") Then
+                    minY = Math.Min(minY, Tbl.Rows(row)("cY") - Tbl.Rows(row)("Rad"))
                 End If
             End If
         Next
@@ -87,7 +84,7 @@ Module ModulePublic
         For row = 0 To Tbl.Rows.Count - 1
             Tbl.Rows(row)("sY") = Tbl.Rows(row)("sY") - minY
             Tbl.Rows(row)("eY") = Tbl.Rows(row)("eY") - minY
-            If Tbl.Rows(row)("Tip") = "AcDbArc" = True Then
+            If Tbl.Rows(row)("Tip") = "AcDbArc" Then
                 Tbl.Rows(row)("cY") = Tbl.Rows(row)("cY") - minY
             End If
         Next
@@ -590,7 +587,6 @@ Module ModulePublic
             Dim Rad As Double = tbl2.Rows(0)("Rad")
             Dim cX As Double = tbl2.Rows(0)("cX")
             Dim cY As Double = tbl2.Rows(0)("cY")
-            Dim sA As Double = tbl1.Rows(0)("sA")
             Dim eA As Double = tbl1.Rows(0)("eA")
             v = tbl1.Rows(0)("V")
             If v = True Then
@@ -659,7 +655,6 @@ Module ModulePublic
             Dim Rad As Double = tbl2.Rows(tbl2.Rows.Count - 1)("Rad")
             Dim cX As Double = tbl2.Rows(tbl2.Rows.Count - 1)("cX")
             Dim cY As Double = tbl2.Rows(tbl2.Rows.Count - 1)("cY")
-            Dim sA As Double = tbl1.Rows(tbl1.Rows.Count - 1)("sA")
             Dim eA As Double = tbl1.Rows(tbl1.Rows.Count - 1)("eA")
             v = tbl1.Rows(tbl1.Rows.Count - 1)("V")
             If v = True Then
@@ -704,8 +699,8 @@ Module ModulePublic
         cl.Proxy = Nothing
         Dim s As String
         Dim CurVersion As String = My.Application.Info.Version.ToString
-        Dim NewVersionS(3) As String
-        Dim OldVersionS(3) As String
+        Dim SrvVersionS() As String
+        Dim CurVersionS() As String
         Try
             s = cl.DownloadString("http://updates.example/cncCAM/version.php")
         Catch
@@ -715,21 +710,20 @@ Module ModulePublic
             cl.Dispose()
         End Try
 
-        ' OldVersionS holds the server reply and NewVersionS holds the running version. Both need
-        ' at least four dot-separated parts, and these indexes sit outside the Try. Val reads the
-        ' leading digits and gives 0 for text.
-        OldVersionS = Split(s, ".")
-        NewVersionS = Split(CurVersion, ".")
+        ' Both versions need at least four dot-separated parts, and these indexes sit outside the
+        ' Try. Val reads the leading digits and gives 0 for text.
+        SrvVersionS = Split(s, ".")
+        CurVersionS = Split(CurVersion, ".")
         ' Only a higher minor, build or revision number within the same major version counts. A
         ' different major version always returns False.
-        If Val(OldVersionS(0)) = Val(NewVersionS(0)) Then
-            If Val(OldVersionS(1)) > Val(NewVersionS(1)) Then
+        If Val(SrvVersionS(0)) = Val(CurVersionS(0)) Then
+            If Val(SrvVersionS(1)) > Val(CurVersionS(1)) Then
                 Return True
-            ElseIf Val(OldVersionS(1)) = Val(NewVersionS(1)) Then
-                If (Val(OldVersionS(2)) > Val(NewVersionS(2))) Then
+            ElseIf Val(SrvVersionS(1)) = Val(CurVersionS(1)) Then
+                If (Val(SrvVersionS(2)) > Val(CurVersionS(2))) Then
                     Return True
-                ElseIf Val(OldVersionS(2)) = Val(NewVersionS(2)) Then
-                    If (Val(OldVersionS(3)) > Val(NewVersionS(3))) Then
+                ElseIf Val(SrvVersionS(2)) = Val(CurVersionS(2)) Then
+                    If (Val(SrvVersionS(3)) > Val(CurVersionS(3))) Then
                         Return True
                     Else
                         Return False
