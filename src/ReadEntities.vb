@@ -1,15 +1,14 @@
 Option Compare Text
-Imports System.IO.StreamReader
 Module ReadEntities
     Public Sub ReadDXF()
-        Dim X1, Y1, X2, Y2, x0, y0, angleS, angleE, Radius As Double
+        Dim X1, Y1, X2, Y2, x0, y0, angleS, angleE, Radius, Bulge As Double
         Dim Deg As Boolean
         Dim tblLine As New DataTable
-        Dim Str, strDXF As String
+        Dim Entity, strDXF As String
         Dim reader As System.IO.StreamReader
         Dim row As DataRow
         Dim i As Long
-        Dim phi, c, D, A, Angle, Length, dX, dY, Chord As Double
+        Dim phi, c, D, A, ChordX, ChordY, dX, dY, Chord As Double
         Main.lstDXF.Reset()
         Main.lstDXF.Columns.Add("Tip", Type.GetType("System.String")) 'Тип элемента
         Main.lstDXF.Columns.Add("sX", Type.GetType("System.Double")) 'X точки начала элемента
@@ -70,11 +69,11 @@ Module ReadEntities
             tblLine.Columns.Add("Y", Type.GetType("System.Double"))
             tblLine.Columns.Add("V", Type.GetType("System.Double"))
             strDXF = reader.ReadLine
-            Str = strDXF
+            Entity = strDXF
             ' Group codes and values come in pairs of lines, and "  0" starts the next entity.
             ' Codes are matched with their leading spaces as written in the file.
             While strDXF <> "  0"
-                If Str = "LINE" Then
+                If Entity = "LINE" Then
                     Select Case strDXF
                         Case " 10"
                             X1 = Val(reader.ReadLine)
@@ -91,7 +90,7 @@ Module ReadEntities
                         Case Else
                             strDXF = reader.ReadLine
                     End Select
-                ElseIf Str = "ARC" Then
+                ElseIf Entity = "ARC" Then
                     Select Case strDXF
                         Case " 10"
                             x0 = Val(reader.ReadLine)
@@ -113,7 +112,7 @@ Module ReadEntities
                         Case Else
                             strDXF = reader.ReadLine
                     End Select
-                ElseIf Str = "LWPOLYLINE" Then
+                ElseIf Entity = "LWPOLYLINE" Then
                     Deg = False
                     While True
                         Select Case strDXF
@@ -125,7 +124,7 @@ Module ReadEntities
                                     row = tblLine.NewRow
                                     row("X") = X1
                                     row("Y") = Y1
-                                    row("V") = Radius
+                                    row("V") = Bulge
                                     tblLine.Rows.Add(row)
                                 End If
                                 Deg = True
@@ -133,12 +132,12 @@ Module ReadEntities
                                 strDXF = reader.ReadLine
                                 ' The bulge is reset for each new vertex, so a vertex without code
                                 ' 42 starts a straight segment.
-                                Radius = 0
+                                Bulge = 0
                             Case " 20"
                                 Y1 = Val(reader.ReadLine)
                                 strDXF = reader.ReadLine
                             Case " 42"
-                                Radius = Val(reader.ReadLine)
+                                Bulge = Val(reader.ReadLine)
                                 strDXF = reader.ReadLine
                             ' The last vertex has no following code 10, so it is stored here when
                             ' the next entity begins.
@@ -146,14 +145,14 @@ Module ReadEntities
                                 row = tblLine.NewRow
                                 row("X") = X1
                                 row("Y") = Y1
-                                row("V") = Radius
+                                row("V") = Bulge
                                 tblLine.Rows.Add(row)
                                 Exit While
                             Case Else
                                 strDXF = reader.ReadLine
                         End Select
                     End While
-                ElseIf Str = "ENDSEC" Then
+                ElseIf Entity = "ENDSEC" Then
                     ' ENDSEC closes the entity section and is the only exit from the reading loop.
                     Exit Do
                 Else
@@ -161,7 +160,7 @@ Module ReadEntities
                     strDXF = reader.ReadLine
                 End If
             End While
-            If Str = "LINE" Then
+            If Entity = "LINE" Then
                 row = Main.lstDXF.NewRow
                 row("Tip") = "AcDbLine"
                 ' Every segment is stored with its smaller-X end as start, so the table can be
@@ -179,7 +178,7 @@ Module ReadEntities
                     row("eY") = Y1
                 End If
                 Main.lstDXF.Rows.Add(row)
-            ElseIf Str = "ARC" Then
+            ElseIf Entity = "ARC" Then
                 row = Main.lstDXF.NewRow
                 row("Tip") = "AcDbArc"
                 row("cX") = x0
@@ -207,7 +206,7 @@ Module ReadEntities
                     row("eY") = Y1
                 End If
                 Main.lstDXF.Rows.Add(row)
-            ElseIf Str = "LWPOLYLINE" Then
+            ElseIf Entity = "LWPOLYLINE" Then
                 ' n vertices give n-1 segments; the last vertex only closes the previous one.
                 For i = 0 To tblLine.Rows.Count - 2
                     row = Main.lstDXF.NewRow
@@ -233,9 +232,9 @@ Module ReadEntities
                         Y1 = tblLine.Rows(i)("Y")
                         X2 = tblLine.Rows(i + 1)("X")
                         Y2 = tblLine.Rows(i + 1)("Y")
-                        Angle = Math.Abs(tblLine.Rows(i)("X") - tblLine.Rows(i + 1)("X"))
-                        Length = Math.Abs(tblLine.Rows(i)("Y") - tblLine.Rows(i + 1)("Y"))
-                        Chord = Math.Sqrt(Angle * Angle + Length * Length)
+                        ChordX = Math.Abs(X1 - X2)
+                        ChordY = Math.Abs(Y1 - Y2)
+                        Chord = Math.Sqrt(ChordX * ChordX + ChordY * ChordY)
                         ' A bulge is the tangent of a quarter of the included angle, so phi is the
                         ' arc's sweep. A bulge of 1 gives phi = pi, a half circle; with a chord of
                         ' 10 the radius is 5 and A is 0, so the centre is the chord midpoint.
@@ -376,8 +375,7 @@ Module ReadEntities
     ''' returned as the same object.
     ''' </summary>
     Private Function SortTable(ByRef tbl As DataTable) As DataTable
-        Dim Tablica As New DataTable
-        Tablica = tbl.Copy
+        Dim Tablica As DataTable = tbl.Copy
         tbl.Clear()
         'Sort DataTable
         Dim rows() As DataRow
@@ -390,8 +388,7 @@ Module ReadEntities
     End Function
 
     Private Function SortPLN(ByRef tbl As DataTable) As DataTable
-        Dim newtable As New DataTable
-        newtable = tbl.Copy
+        Dim newtable As DataTable = tbl.Copy
         tbl.Clear()
         'Sort DataTable
         Dim rows() As DataRow
