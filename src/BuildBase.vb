@@ -1,7 +1,6 @@
 Option Compare Text
 
 Imports System.Math
-Imports System.IO.File
 
 Module BuildBase
 
@@ -101,7 +100,7 @@ Module BuildBase
         lstX.Reset()
         lstX.Columns.Add("X", Type.GetType("System.Double"))
 
-        Dim iStr1, iStr2, i, j, iTmp1, iTmp2 As Integer
+        Dim i, j As Integer
         Dim dRow As DataRow
         Dim iMax As Integer
         Dim dX As Double
@@ -157,7 +156,6 @@ Module BuildBase
         lstStr.Columns.Add("Str1", Type.GetType("System.Int32"))
         lstStr.Columns.Add("Str2", Type.GetType("System.Int32"))
 
-        iTmp2 = 0
         For i = 0 To lstX.Rows.Count - 1
             dX = lstX.Rows(i)("X")
 
@@ -455,8 +453,7 @@ Module BuildBase
     ''' delete loop relies on.
     ''' </summary>
     Private Function SortTable(ByRef _table As DataTable) As DataTable
-        Dim _tempTable As New DataTable
-        _tempTable = _table.Copy
+        Dim _tempTable As DataTable = _table.Copy
         _table.Clear()
 
         ' An empty filter selects every row.
