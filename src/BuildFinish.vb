@@ -8,7 +8,7 @@ Option Compare Text
 Module BuildFinish
 
     Public Sub MoveTo0Finish()
-        Dim i As Long, smy, Dsc As Double, ble As Double, smxr As Double, ble2 As Double
+        Dim i As Long, smy As Double, smxr As Double
         ' This value is read once before the loop, because the loop sets this very cell to zero.
         ' lstFnl2 must have at least one row. All three tables shift by the same amount, so they
         ' keep their relative position and lstFnl2 then starts at X = 0. Example: a first sX of
@@ -49,10 +49,7 @@ Module BuildFinish
         For i = 0 To lstFnl2.Rows.Count - 1
             If lstFnl2.Rows(i).Item("Tip") = "AcDbArc" Then
                 If lstFnl2.Rows(i).Item("V") Then
-                    Dsc = lstFnl2.Rows(i).Item("Rad")
-                    ble = lstFnl2.Rows(i).Item("cY")
-                    ble2 = ble - Dsc
-                    smy = Math.Min(smy, ble2)
+                    smy = Math.Min(smy, lstFnl2.Rows(i).Item("cY") - lstFnl2.Rows(i).Item("Rad"))
                 End If
             End If
         Next i
@@ -86,7 +83,7 @@ Module BuildFinish
         Dim rez As Double = Val(FormSet.tbRezBetween.Text)
         ' Only one profile is offset by rez. The same parity decides which profile gets the
         ' approach moves at its start and which gets the retract moves at its end.
-        If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+        If Even(Val(FormSet.tbQntLayer.Text)) Then
             For nr = 0 To lstFnl1.Rows.Count - 1
                 lstFnl1.Rows.Item(nr).Item("sX") = lstFnl1.Rows.Item(nr).Item("sX") + rez
                 lstFnl1.Rows.Item(nr).Item("eX") = lstFnl1.Rows.Item(nr).Item("eX") + rez
@@ -109,7 +106,7 @@ Module BuildFinish
         Dim tY As Double = -Val(FormSet.tbSafetyDist.Text)
 
         Dim NewRow As DataRow
-        If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+        If Even(Val(FormSet.tbQntLayer.Text)) Then
             NewRow = lstFnl1.NewRow
             NewRow.Item("Tip") = "AcDbLine"
             NewRow.Item("sX") = lstFnl1.Rows(0).Item("sX")
@@ -184,7 +181,7 @@ Module BuildFinish
     End Sub
 
     Public Sub BuildFinishPointX()
-        Dim i, sL1, i1, i2, nr1 As Integer, xS As Double
+        Dim i, i1, i2, nr1 As Integer, xS As Double
         Dim newRW As DataRow
         ' Reset drops columns as well as rows, so the X column can be added again on every run.
         lstX.Reset()
@@ -236,8 +233,6 @@ Module BuildFinish
         ' Each row pairs an X with the index of the lstFnl1 segment (Str1) and the lstFnl2 segment
         ' (Str2) in use from that X. A -1 marks the side that has no segment during a vertical
         ' step.
-        sL1 = 0
-
         For i = 0 To lstX.Rows.Count - 1
             xS = lstX.Rows(i).Item("X")
 
@@ -315,9 +310,9 @@ Module BuildFinish
         Dim Pnt2X, Pnt2Y1, Pnt2Y2, Pnt2Xe, Pnt2Ye As Double
         Dim X1Ln, Y1Ln, X2Ln, Y2Ln As Double
 
-        Dim C1x, C1y, R1, V1 As Double
-        Dim C2x, C2y, R2, V2 As Double
-        Dim PntArQuantitative As Double = Val(FormSet.tbPrecision.Text)
+        Dim C1x, C1y, R1 As Double, V1 As Boolean
+        Dim C2x, C2y, R2 As Double, V2 As Boolean
+        Dim ArcStep As Double = Val(FormSet.tbPrecision.Text)
 
         lstPntFn.Reset()
         lstPntFn.Columns.Add("X", Type.GetType("System.Double"))
@@ -357,7 +352,7 @@ Module BuildFinish
                     ' With an even layer count, Y takes the profile-2 height and Z the profile-1
                     ' height; an odd count swaps them. The same parity chose which profile
                     ' BldFinish shifted.
-                    If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                    If Even(Val(FormSet.tbQntLayer.Text)) Then
                         newRw.Item("Y") = Pnt2Y2
                         newRw.Item("Z") = Pnt1Y2
                     Else
@@ -372,7 +367,7 @@ Module BuildFinish
                     Pnt2Y2 = ((Pnt2Ye - Pnt2Y1) * Pnt1X + (Pnt2Xe * Pnt2Y1 - Pnt2X * Pnt2Ye)) / (Pnt2Xe - Pnt2X)
                     newRw = lstPntFn.NewRow
                     newRw.Item("X") = Pnt1X
-                    If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                    If Even(Val(FormSet.tbQntLayer.Text)) Then
                         newRw.Item("Y") = Pnt2Y2
                         newRw.Item("Z") = Pnt1Y2
                     Else
@@ -403,7 +398,7 @@ Module BuildFinish
                     ' may stop short of LsX2, so the end point is added after the loop; if the
                     ' step lands exactly on LsX2, that X appears twice. Example: step 0.5 from 2
                     ' to 3.2 gives 2, 2.5, 3.0 and then 3.2.
-                    For Pnt1X = LsX1 To LsX2 Step PntArQuantitative
+                    For Pnt1X = LsX1 To LsX2 Step ArcStep
                         If Not (V1) Then
                             ' This is the circle equation, where V true selects the lower half.
                             ' Pnt1X must lie within cX ± Rad, otherwise Math.Sqrt returns NaN.
@@ -418,7 +413,7 @@ Module BuildFinish
                         End If
                         newRw = lstPntFn.NewRow
                         newRw.Item("X") = Pnt1X
-                        If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                        If Even(Val(FormSet.tbQntLayer.Text)) Then
                             newRw.Item("Y") = Pnt2Y2
                             newRw.Item("Z") = Pnt1Y2
                         Else
@@ -440,7 +435,7 @@ Module BuildFinish
                     End If
                     newRw = lstPntFn.NewRow
                     newRw.Item("X") = Pnt1X
-                    If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                    If Even(Val(FormSet.tbQntLayer.Text)) Then
                         newRw.Item("Y") = Pnt2Y2
                         newRw.Item("Z") = Pnt1Y2
                     Else
@@ -463,7 +458,7 @@ Module BuildFinish
                     Pnt2Ye = lstFnl2.Rows(Str2).Item("eY")
                     Dim LsX1 As Double = lstStr.Rows(Str).Item("X")
                     Dim LsX2 As Double = lstStr.Rows(Str + 1).Item("X")
-                    For Pnt1X = LsX1 To LsX2 Step PntArQuantitative
+                    For Pnt1X = LsX1 To LsX2 Step ArcStep
                         If Not (V1) Then
                             Pnt1Y2 = C1y + Math.Sqrt(R1 ^ 2 - (Pnt1X - C1x) ^ 2)
                         Else
@@ -472,7 +467,7 @@ Module BuildFinish
                         Pnt2Y2 = ((Pnt2Ye - Pnt2Y1) * Pnt1X + (Pnt2Xe * Pnt2Y1 - Pnt2X * Pnt2Ye)) / (Pnt2Xe - Pnt2X)
                         newRw = lstPntFn.NewRow
                         newRw.Item("X") = Pnt1X
-                        If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                        If Even(Val(FormSet.tbQntLayer.Text)) Then
                             newRw.Item("Y") = Pnt2Y2
                             newRw.Item("Z") = Pnt1Y2
                         Else
@@ -490,7 +485,7 @@ Module BuildFinish
                     Pnt2Y2 = ((Pnt2Ye - Pnt2Y1) * Pnt1X + (Pnt2Xe * Pnt2Y1 - Pnt2X * Pnt2Ye)) / (Pnt2Xe - Pnt2X)
                     newRw = lstPntFn.NewRow
                     newRw.Item("X") = Pnt1X
-                    If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                    If Even(Val(FormSet.tbQntLayer.Text)) Then
                         newRw.Item("Y") = Pnt2Y2
                         newRw.Item("Z") = Pnt1Y2
                     Else
@@ -513,7 +508,7 @@ Module BuildFinish
                     V2 = lstFnl2.Rows(Str2).Item("V")
                     Dim LsX1 As Double = lstStr.Rows(Str).Item("X")
                     Dim LsX2 As Double = lstStr.Rows(Str + 1).Item("X")
-                    For Pnt1X = LsX1 To LsX2 Step PntArQuantitative
+                    For Pnt1X = LsX1 To LsX2 Step ArcStep
                         Pnt1Y2 = ((Y2Ln - Y1Ln) * Pnt1X + (X2Ln * Y1Ln - X1Ln * Y2Ln)) / (X2Ln - X1Ln)
                         If Not (V2) Then
                             Pnt2Y2 = C2y + Math.Sqrt(R2 ^ 2 - (Pnt1X - C2x) ^ 2)
@@ -522,7 +517,7 @@ Module BuildFinish
                         End If
                         newRw = lstPntFn.NewRow
                         newRw.Item("X") = Pnt1X
-                        If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                        If Even(Val(FormSet.tbQntLayer.Text)) Then
                             newRw.Item("Y") = Pnt2Y2
                             newRw.Item("Z") = Pnt1Y2
                         Else
@@ -540,7 +535,7 @@ Module BuildFinish
                     End If
                     newRw = lstPntFn.NewRow
                     newRw.Item("X") = Pnt1X
-                    If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                    If Even(Val(FormSet.tbQntLayer.Text)) Then
                         newRw.Item("Y") = Pnt2Y2
                         newRw.Item("Z") = Pnt1Y2
                     Else
@@ -562,7 +557,7 @@ Module BuildFinish
 
                 newRw = lstPntFn.NewRow
                 newRw.Item("X") = Pnt1X
-                If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                If Even(Val(FormSet.tbQntLayer.Text)) Then
                     newRw.Item("Y") = lstPntFn.Rows(lstPntFn.Rows.Count - 1).Item("Y")
                     newRw.Item("Z") = Y1Ln
                 Else
@@ -572,7 +567,7 @@ Module BuildFinish
                 lstPntFn.Rows.Add(newRw)
                 newRw = lstPntFn.NewRow
                 newRw.Item("X") = Pnt1X
-                If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                If Even(Val(FormSet.tbQntLayer.Text)) Then
                     newRw.Item("Y") = lstPntFn.Rows(lstPntFn.Rows.Count - 1).Item("Y")
                     newRw.Item("Z") = Y2Ln
                 Else
@@ -591,7 +586,7 @@ Module BuildFinish
                 Pnt2Ye = lstFnl2.Rows(Str2).Item("eY")
                 newRw = lstPntFn.NewRow
                 newRw.Item("X") = Pnt1X
-                If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                If Even(Val(FormSet.tbQntLayer.Text)) Then
                     newRw.Item("Y") = Pnt2Y1
                     newRw.Item("Z") = lstPntFn.Rows(lstPntFn.Rows.Count - 1).Item("Z")
                 Else
@@ -601,7 +596,7 @@ Module BuildFinish
                 lstPntFn.Rows.Add(newRw)
                 newRw = lstPntFn.NewRow
                 newRw.Item("X") = Pnt1X
-                If Even(CInt(Val(FormSet.tbQntLayer.Text))) Then
+                If Even(Val(FormSet.tbQntLayer.Text)) Then
                     newRw.Item("Y") = Pnt2Ye
                     newRw.Item("Z") = lstPntFn.Rows(lstPntFn.Rows.Count - 1).Item("Z")
                 Else
@@ -622,16 +617,15 @@ Module BuildFinish
     ''' </summary>
     Private Function SortTableX(ByRef _table As DataTable) As DataTable
         'тут таблица сортируется
-        Dim vToSort As DataTable = New DataTable()
         ' The copy is made first because Clear empties the rows that Select reads.
-        vToSort = _table.Copy()
+        Dim vToSort As DataTable = _table.Copy()
         _table.Clear()
 
         'array of data rows to iterate over sorted datatable
-        Dim sorted__Rows As DataRow() = vToSort.Select("", "X ASC")
+        Dim sortedRows As DataRow() = vToSort.Select("", "X ASC")
 
         'iterate over sorted data rows and add them to your original/target datatable
-        For Each row As DataRow In sorted__Rows
+        For Each row As DataRow In sortedRows
             _table.ImportRow(row)
         Next
 
