@@ -6,8 +6,6 @@ Module Regim1Rez2
         Dim i&
         Dim j%
         Dim t1#
-        Dim gy1$
-        Dim gz1$
         Dim y1#, z1#
         Dim dly1#
         Dim qntL%
@@ -31,10 +29,6 @@ Module Regim1Rez2
         Next
 
 
-        gy1 = "Y1"
-        gz1 = "Z1"
-
-
         ' One layer is the finishing pass alone, with no Y1 and Z1 columns to fill.
         If qntL > 1 Then
             For j = 0 To Main.lstPnt.Rows.Count - 1
@@ -44,13 +38,13 @@ Module Regim1Rez2
                 If y1 > 0 Then
                     y1 = y1 * t1 * m
                 End If
-                Main.lstPnt.Rows(j)(gy1) = y1
+                Main.lstPnt.Rows(j)("Y1") = y1
 
                 z1 = Main.lstPnt.Rows(j)("Z")
                 If z1 > 0 Then
                     z1 = z1 * t1
                 End If
-                Main.lstPnt.Rows(j)(gz1) = z1
+                Main.lstPnt.Rows(j)("Z1") = z1
 
 
             Next
@@ -124,7 +118,7 @@ Module Regim1Rez2
         Dim r As DataRow
         Dim sfd As New SaveFileDialog
         Dim new_path As String
-        Dim indexRowNext As UShort
+        Dim mergedFeed As UShort
         Dim rowIndexLast As Long
 
         dt.Columns.Add("X", Type.GetType("System.Double"))
@@ -237,7 +231,7 @@ Module Regim1Rez2
         rowIndexLast = dt.Rows.Count - 1
         i = 0
         Do
-            indexRowNext = 0
+            mergedFeed = 0
 
             ' Consecutive rows with equal rounded X, Y and Z are merged into the earlier one.
             ' Deleting a freshly added row removes it from the table, so i+1 then names the next
@@ -247,23 +241,19 @@ Module Regim1Rez2
         And dt.Rows(i)("Z") = dt.Rows(i + 1)("Z")
 
 
-                If IsDBNull(dt.Rows(i)("F")) Then
-
-                Else
+                If Not IsDBNull(dt.Rows(i)("F")) Then
                     ' A feed set on either row survives the merge, and the later row's feed wins.
                     ' The feed must fit a UShort (0 to 65535), or the conversion throws.
-                    indexRowNext = dt.Rows(i)("F")
+                    mergedFeed = dt.Rows(i)("F")
                 End If
 
-                If IsDBNull(dt.Rows(i + 1)("F")) Then
-
-                Else
-                    indexRowNext = dt.Rows(i + 1)("F")
+                If Not IsDBNull(dt.Rows(i + 1)("F")) Then
+                    mergedFeed = dt.Rows(i + 1)("F")
                 End If
 
                 dt.Rows(i + 1).Delete()
-                If indexRowNext > 0 Then
-                    dt.Rows(i)("F") = indexRowNext
+                If mergedFeed > 0 Then
+                    dt.Rows(i)("F") = mergedFeed
                 End If
 
 
@@ -304,7 +294,6 @@ Module Regim1Rez2
         End If
         mystream = New System.IO.StreamWriter(new_path)
         For i = 0 To dt.Rows.Count - 1
-            ch = ""
             If i = 0 Or i = dt.Rows.Count - 1 Then
                 ch = "G0"
             Else
