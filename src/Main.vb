@@ -25,7 +25,7 @@ Module Main
         MoveTo0(lstDXF)
         Dim rad As Double = Val(FormSet.tbRezRadius.Text)
         DrawOffset(lstDXF, lstFnl1, rad)
-        DrawOffset(lstDXF, lstFnl2, rad)
+        lstFnl2 = lstFnl1.Copy()
         DrawOffset(lstDXF, lstB1, rad + Val(FormSet.tbLayerFinal.Text))
         MoveTo0Finish()
     End Sub
